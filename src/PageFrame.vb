@@ -241,9 +241,70 @@ Public Class PageFrame
         End Set
     End Property
 
+    Public Property Logo_Width() As Single
+        Set(ByVal Value As Single)
+            _Logo_Width = Value
+        End Set
+        Get
+            Return _Logo_Width
+        End Get
+    End Property
+
+    Public Property Pos_Width() As Single
+        Set(ByVal Value As Single)
+            _Pos_Width = Value
+        End Set
+        Get
+            Return _Pos_Width
+        End Get
+    End Property
+
+    Public Property Date_Width() As Single
+        Set(ByVal Value As Single)
+            _Date_Width = Value
+        End Set
+        Get
+            Return _Date_Width
+        End Get
+    End Property
+
+    Public Property Header_Height() As Single
+        Set(ByVal Value As Single)
+            _Header_Height = Value
+        End Set
+        Get
+            Return _Header_Height
+        End Get
+    End Property
+
+    Public Property Footer_Height() As Single
+        Set(ByVal Value As Single)
+            _Footer_Height = Value
+        End Set
+        Get
+            Return _Footer_Height
+        End Get
+    End Property
+
     Private _Copyright As String
+    Public Property Copyright() As String
+        Set(ByVal Value As String)
+            _Copyright = Value
+        End Set
+        Get
+            Return _Copyright
+        End Get
+    End Property
 
     Private _Visible As Boolean
+    Public Property Visible() As Boolean
+        Set(ByVal Value As Boolean)
+            _Visible = Value
+        End Set
+        Get
+            Return _Visible
+        End Get
+    End Property
 
     Private _Page As Integer
     Private _MaxPage As Integer
@@ -486,7 +547,7 @@ Public Class PageFrame
     End Sub
 
     Public Sub LineRowPage(ByVal g As Graphics, ByVal penWidth As Single, ByVal penDashStyle As Drawing2D.DashStyle, ByVal penColor As Drawing.Color)
-        LineRow(g, penWidth, penDashStyle, penColor, 0, _Printer.MarginBounds.Width, True)
+        LineRowPage(g, penWidth, penDashStyle, penColor, 0, _Printer.MarginBounds.Width, True)
     End Sub
     Public Sub LineRowPage(ByVal g As Graphics, ByVal penWidth As Single, ByVal penDashStyle As Drawing2D.DashStyle, ByVal penColor As Drawing.Color, ByVal x As Single, ByVal length As Single, ByVal CrLf As Boolean)
         If IsPage() Then
@@ -852,6 +913,7 @@ Public Class PageFrame
     Public Sub New()
 
         _useResources = True
+        _fString = New FString
         ' An empty culture name gives the invariant culture, which reads tab positions with '.'
         ' regardless of the user's locale.
         _neutralCultur = New CultureInfo("", False) 'Kultur für total neutrales Format (ohne Tausendertrennzeichen)
