@@ -135,11 +135,11 @@ Public Class FStringTests
     <Fact()> Public Sub BoldIsWiderThanPlain()
         Using p As New Page()
             Dim f As New FString()
-            f.Draw("WWWW", p.g, p.Font, Brushes.Black, 10, 10)
+            f.Draw("mmmm", p.g, p.Font, Brushes.Black, 10, 10)
             Dim plain As Single = f.TextWidth
             Dim plainInk As Rectangle = p.Ink()
             p.g.Clear(Color.White)
-            f.Draw("</bold/WWWW/>", p.g, p.Font, Brushes.Black, 10, 10)
+            f.Draw("</bold/mmmm/>", p.g, p.Font, Brushes.Black, 10, 10)
             Assert.True(f.TextWidth > plain)
             Assert.True(p.Ink().Right > plainInk.Right)
         End Using
