@@ -77,6 +77,7 @@ Public Class FString
         Dim idxE As Integer
         Dim Textstile As String
         Dim TextValue As String
+        Dim Style As FontStyle
         Dim Pen As Single = 0
         Dim Width As Single = 0
 
@@ -85,7 +86,6 @@ Public Class FString
             If idxS = -1 Then Exit Do
 
             Pen += OutPiece(Text.Substring(0, idxS), g, Font, FontStyle.Regular, Brush, X + Pen, Y)
-            Width = Math.Max(Width, Pen)
             Text = Text.Substring(idxS + 2)
 
             ' Name and content are split as in RTFText.fOutText.
@@ -95,22 +95,26 @@ Public Class FString
             TextValue = Text.Substring(idx + 1, idxE - idx - 1)
             Text = Text.Substring(idxE + 2)
 
-            Select Case Textstile
-                Case "TAB"
-                    ' '.' is the decimal point, as PageFrame.MeasureString reads it.
-                    Pen = CSng(Convert.ToDouble(TextValue, Globalization.CultureInfo.InvariantCulture))
-                Case "BOLD"
-                    Pen += OutPiece(TextValue, g, Font, FontStyle.Bold, Brush, X + Pen, Y)
-                Case "UNL"
-                    Pen += OutPiece(TextValue, g, Font, FontStyle.Underline, Brush, X + Pen, Y)
-                Case "ITA"
-                    Pen += OutPiece(TextValue, g, Font, FontStyle.Italic, Brush, X + Pen, Y)
-                Case "STO"
-                    Pen += OutPiece(TextValue, g, Font, FontStyle.Strikeout, Brush, X + Pen, Y)
-                Case Else
-                    Pen += OutPiece(TextValue, g, Font, FontStyle.Regular, Brush, X + Pen, Y)
-            End Select
-            Width = Math.Max(Width, Pen)
+            If Textstile = "TAB" Then
+                ' The pen can move back, so the width reached so far is kept. '.' is the decimal
+                ' point, as PageFrame.MeasureString reads it.
+                Width = Math.Max(Width, Pen)
+                Pen = CSng(Convert.ToDouble(TextValue, Globalization.CultureInfo.InvariantCulture))
+            Else
+                Select Case Textstile
+                    Case "BOLD"
+                        Style = FontStyle.Bold
+                    Case "UNL"
+                        Style = FontStyle.Underline
+                    Case "ITA"
+                        Style = FontStyle.Italic
+                    Case "STO"
+                        Style = FontStyle.Strikeout
+                    Case Else
+                        Style = FontStyle.Regular
+                End Select
+                Pen += OutPiece(TextValue, g, Font, Style, Brush, X + Pen, Y)
+            End If
         Loop
 
         Pen += OutPiece(Text, g, Font, FontStyle.Regular, Brush, X + Pen, Y)
