@@ -110,7 +110,7 @@ Public Class PageFrame
         End Get
     End Property
 
-    Private _ColorMatrix As ColorMatrix
+    Private _ColorMatrix As ColorMatrix = New ColorMatrix()
 
     Public ReadOnly Property ClientBound As RectangleF
         Get
@@ -598,8 +598,8 @@ Public Class PageFrame
     End Sub
     Public Sub OutTextRowf(ByVal g As Graphics, ByVal x As Single, ByVal Row As Integer, ByVal Text As String, ByVal CrLf As Boolean)
         If IsPage() Then
-            _fString.Draw(Text, g, _Font, Brushes.Black, x, _ClientBounds.Top + (_Row - _StartRow) * _HeightRow)
-            _Current.X = _ClientBounds.Left + _fString.TextWidth
+            _fString.Draw(Text, g, _Font, Brushes.Black, x, _ClientBounds.Top + (Row - _StartRow) * _HeightRow)
+            _Current.X = x + _fString.TextWidth
         End If
         If CrLf Then
             _Row = _Row + 1
