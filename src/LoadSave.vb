@@ -115,7 +115,7 @@ Public Class LoadSave
                 ' The path is stored before LoadFile runs, so FileName already holds it during the
                 ' load and keeps it even if loading throws.
                 _FileName = FileName
-                _LoadSaveObj.LoadFile()
+                If Not _LoadSaveObj.LoadFile() Then Return False
                 If Not (_RecentFileList Is Nothing) Then
                     _RecentFileList.Add(_FileName)
                 End If
@@ -138,7 +138,7 @@ Public Class LoadSave
             If _FileOpen.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Try
                     _FileName = _FileOpen.FileName
-                    _LoadSaveObj.LoadFile()
+                    If Not _LoadSaveObj.LoadFile() Then Return False
                     If Not (_RecentFileList Is Nothing) Then
                         _RecentFileList.Add(_FileName)
                     End If
@@ -160,7 +160,7 @@ Public Class LoadSave
         If _FileName = "" Then
             Return SaveAs()
         Else
-            _LoadSaveObj.SaveFile()
+            If Not _LoadSaveObj.SaveFile() Then Return False
             'Add the file to RecentFileList
             If Not (_RecentFileList Is Nothing) Then
                 _RecentFileList.Add(_FileName)
@@ -176,7 +176,7 @@ Public Class LoadSave
             ' The chosen path replaces FileName before SaveFile runs; cancelling the dialog leaves
             ' the old name unchanged.
             _FileName = _FileSave.FileName
-            _LoadSaveObj.SaveFile()
+            If Not _LoadSaveObj.SaveFile() Then Return False
             'Add the file to RecentFileList
             If Not (_RecentFileList Is Nothing) Then
                 _RecentFileList.Add(_FileName)

@@ -351,6 +351,7 @@ Public Class PageFrame
         g.PageUnit = GraphicsUnit.Millimeter
         g.PageScale = 1
         _HeightRow = g.MeasureString("ABC", _Font).Height
+        g.Dispose()
         ' Truncates, so a partial row at the bottom is left unused. Example: 250 mm height with
         ' 4.2 mm rows gives 59 rows.
         _RowsPage = CInt(Int(_ClientBounds.Height / _HeightRow))
@@ -493,8 +494,10 @@ Public Class PageFrame
             ' The line runs through the middle of the current row; x is relative to the client
             ' left edge.
             Y = _ClientBounds.Top + (Row - _StartRow) * _HeightRow + 0.5F * _HeightRow
-            g.DrawLine(New Pen(Color.Black, 0.25F), _ClientBounds.Left + x, Y, _ClientBounds.Left + x + length, Y)
-            _Current.X = x + length
+            Using pen As New Pen(Color.Black, 0.25F)
+                g.DrawLine(pen, _ClientBounds.Left + x, Y, _ClientBounds.Left + x + length, Y)
+            End Using
+            _Current.X = _ClientBounds.Left + x + length
         End If
         If CrLf Then
             _Row = _Row + 1
@@ -513,7 +516,7 @@ Public Class PageFrame
                 g.DrawLine(pen, _ClientBounds.Left + x, Y, _ClientBounds.Left + x + length, Y)
             End Using
 
-            _Current.X = x + length
+            _Current.X = _ClientBounds.Left + x + length
         End If
         If CrLf Then
             _Row = _Row + 1
@@ -537,8 +540,10 @@ Public Class PageFrame
             g.SetClip(_Printer.MarginBounds)
             Dim Y As Single
             Y = _ClientBounds.Top + (Row - _StartRow) * _HeightRow + 0.5F * _HeightRow
-            g.DrawLine(New Pen(Color.Black, 0.25F), _Printer.Margins.Left + x, Y, _Printer.Margins.Left + x + length, Y)
-            _Current.X = x + length
+            Using pen As New Pen(Color.Black, 0.25F)
+                g.DrawLine(pen, _Printer.Margins.Left + x, Y, _Printer.Margins.Left + x + length, Y)
+            End Using
+            _Current.X = _Printer.Margins.Left + x + length
             g.Restore(state)
         End If
         If CrLf Then
@@ -561,7 +566,7 @@ Public Class PageFrame
                 g.DrawLine(pen, _Printer.Margins.Left + x, Y, _Printer.Margins.Left + x + length, Y)
             End Using
 
-            _Current.X = x + length
+            _Current.X = _Printer.Margins.Left + x + length
             g.Restore(state)
         End If
         If CrLf Then
@@ -586,7 +591,9 @@ Public Class PageFrame
     End Sub
     Public Sub OutTextRowf(ByVal g As Graphics, ByVal Text As String, ByVal CrLf As Boolean, ByVal FontColor As Drawing.Color)
         If IsPage() Then
-            _fString.Draw(Text, g, _Font, New SolidBrush(FontColor), _ClientBounds.Left, _ClientBounds.Top + (_Row - _StartRow) * _HeightRow)
+            Using FontBrush As New SolidBrush(FontColor)
+                _fString.Draw(Text, g, _Font, FontBrush, _ClientBounds.Left, _ClientBounds.Top + (_Row - _StartRow) * _HeightRow)
+            End Using
             _Current.X = _ClientBounds.Left + _fString.TextWidth
         End If
         If CrLf Then
@@ -907,6 +914,9 @@ Public Class PageFrame
             g.RotateTransform(-90.0F)
             g.DrawString(_TextDALNONO_LANLADEX & _Copyright, FontH, Brushes.Black, 0, 0)
             g.Restore(state)
+            Atts.Dispose()
+            FontH.Dispose()
+            Pen.Dispose()
         End If
 
     End Sub
@@ -922,8 +932,8 @@ Public Class PageFrame
     Public Sub SetRowAtCurrentY(ByVal Y As Double)
         ' Keeps the page base from _Row and adds the row that contains Y; a Y above the client top
         ' counts as the first row. Example: 4 mm rows, _Row 30 with 24 per page, Y = Top + 10
-        ' gives 24 + 2 + 1 = 27.
-        _Row = (CInt(Int(_Row / _RowsPage)) * _RowsPage) + CInt(Int(Math.Max(0, Y - _ClientBounds.Top) / _HeightRow)) + 1
+        ' gives 24 + 2 + 1 = 27, and _Row 24 keeps the base 0 of its page.
+        _Row = (CInt(Int((_Row - 1) / _RowsPage)) * _RowsPage) + CInt(Int(Math.Max(0, Y - _ClientBounds.Top) / _HeightRow)) + 1
     End Sub
 
     Private Function GetPurText(ByVal text As String) As String

@@ -159,6 +159,7 @@ Public Class Print_PHYSICAL
                 m_MarginBounds.Height = Math.Min(m_PrintHeight_PHYSICAL - m_MarginBounds.Y - Bottom, m_PrintHeight)
 
             End If
+            g.Dispose()
 
         Catch ex As Exception
             m_InvalidPrinterException = True

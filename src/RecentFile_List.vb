@@ -31,10 +31,10 @@ Public Class RecentFile_List
         End Set
     End Property
 
-    'Die Dateinamenliste duch Index "0...9"
+    'Die Dateinamenliste duch Index "0...9"; Index 0 ist der Separator und gibt Nothing
     Default Public ReadOnly Property MnuItem(ByVal Index As Byte) As ToolStripMenuItem
         Get
-            Return m_mnuItemFileList(Index)
+            Return TryCast(m_mnuItemFileList(Index), ToolStripMenuItem)
         End Get
     End Property
 

@@ -35,6 +35,7 @@ Public Class Table
     Private _StringFormat As StringFormat = New StringFormat()
     Private _HeadColCombineList As New ArrayList
     Private _OptimizedForFax As Boolean = False
+    Private _RowHeightBandTaken As Boolean = False
     Private _ColorBlackWhite As Boolean = False
 #End Region
 
@@ -173,7 +174,7 @@ Public Class Table
                 'Zum schnelleren Abfragen
                 _Height = 0F
                 ' Height is rebuilt as the sum of all rows, so heights 10, 20 and 30 give 60.
-                For i As Integer = 0 To _RowHeight.Capacity - 1
+                For i As Integer = 0 To _RowHeight.Count - 1
                     _Height += CType(_RowHeight(i), Single)
                 Next
             End If
@@ -194,7 +195,7 @@ Public Class Table
                 _ColWidth(Index) = Value
                 'Zum schnelleren Abfragen
                 _Width = 0.0F
-                For i As Integer = 0 To _ColWidth.Capacity - 1
+                For i As Integer = 0 To _ColWidth.Count - 1
                     _Width += CType(_ColWidth(i), Single)
                 Next
             End If
@@ -258,6 +259,7 @@ Public Class Table
 		_RowHeight.Clear()
 		_ColWidth.Clear()
         _HeadColCombineList.Clear()
+        _RowHeightBandTaken = False
 
 		_Left = Left
 		_Top = Top
@@ -317,11 +319,12 @@ Public Class Table
 
         'Oberstes Element der Tabelle übergross erstellen
         If (_HeadColCombineList.Count > 0) Then
-            ' The band takes its height from row 0, and the reduced height is written back into
-            ' the list. TextMatrix and SelectRow add the band height and then use this shorter row
-            ' 0, so their positions match the grid only after Draw has run. Height is not
-            ' recomputed here.
-            _RowHeight(0) = CType(_RowHeight(0), Single) - _HeadColCombineHeight
+            ' The band takes its height from row 0 once after Init, and the reduced height is
+            ' written back into the list. TextMatrix and SelectRow add the band height and then
+            ' use this shorter row 0, so their positions match the grid only after Draw has run.
+            ' Height is not recomputed here.
+            If Not _RowHeightBandTaken Then _RowHeight(0) = CType(_RowHeight(0), Single) - _HeadColCombineHeight
+            _RowHeightBandTaken = True
             Dim currentCol As Integer
             Dim HeadColCombineWidth As Single
             For i As Integer = 0 To _HeadColCombineList.Count - 1
@@ -342,10 +345,12 @@ Public Class Table
                 Next
 
                 ' Filling before outlining keeps the border on top of the shading.
-                g.FillRectangle(New SolidBrush(ColCombineRectColor), CurXPos, CurYPos, HeadColCombineWidth, _HeadColCombineHeight)
-                g.DrawRectangle(RectPen, CurXPos, CurYPos, HeadColCombineWidth, _HeadColCombineHeight)
-                g.DrawString(hcc.Text, New Font(_Font.Name, _Font.Size, FontStyle.Bold), _
-                    Brushes.Black, New RectangleF(CurXPos, CurYPos, HeadColCombineWidth, _HeadColCombineHeight + _LineWidth), _StringFormat)
+                Using ColCombineBrush As New SolidBrush(ColCombineRectColor), BoldFont As New Font(_Font.Name, _Font.Size, FontStyle.Bold)
+                    g.FillRectangle(ColCombineBrush, CurXPos, CurYPos, HeadColCombineWidth, _HeadColCombineHeight)
+                    g.DrawRectangle(RectPen, CurXPos, CurYPos, HeadColCombineWidth, _HeadColCombineHeight)
+                    g.DrawString(hcc.Text, BoldFont, _
+                        Brushes.Black, New RectangleF(CurXPos, CurYPos, HeadColCombineWidth, _HeadColCombineHeight + _LineWidth), _StringFormat)
+                End Using
 
             Next
 
@@ -366,12 +371,15 @@ Public Class Table
 
                 ' A cell is shaded when it lies in a fixed row or a fixed column.
                 If (currentCol < _FixedCols Or currentRow < _FixedRows) Then
-                    g.FillRectangle(New SolidBrush(FixedRectColor), CurXPos, CurYPos, _
-                        CType(_ColWidth(currentCol), Single), CType(_RowHeight(currentRow), Single))
+                    Using FixedBrush As New SolidBrush(FixedRectColor)
+                        g.FillRectangle(FixedBrush, CurXPos, CurYPos, _
+                            CType(_ColWidth(currentCol), Single), CType(_RowHeight(currentRow), Single))
+                    End Using
                 End If
                 g.DrawRectangle(RectPen, CurXPos, CurYPos, CType(_ColWidth(currentCol), Single), CType(_RowHeight(currentRow), Single))
             Next
         Next
+        RectPen.Dispose()
     End Sub
 
 #End Region
@@ -517,6 +525,7 @@ Public Class Table
         ' minus 4.
         g.DrawRectangle(RectPen, _Left + 2 * _LineWidth, CurYPos + 2 * _LineWidth, _Width - 4 * _LineWidth, _
             CType(_RowHeight(Row), Single) - 4 * _LineWidth)
+        RectPen.Dispose()
     End Sub
     ''' <summary>
     ''' Nothing is checked here, and Draw indexes the column widths directly with these values.

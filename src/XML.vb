@@ -19,17 +19,20 @@ Public Class XML
 
         End If
 
-        ' The builder is shared across calls, so it is emptied before each use.
-        sb.Length = 0
-        sb.Append(value)
-        ' Ampersands must be replaced first, or the ampersands in the entities added below
-        ' would be escaped a second time.
-        sb.Replace("&", "&amp;")
-        sb.Replace("'", "&apos;")
-        sb.Replace("<", "&lt;")
-        sb.Replace(">", "&gt;")
-        sb.Replace("""", "&quot;")
-        Return sb.ToString()
+        ' The builder is shared across calls and threads, so it is locked and emptied before
+        ' each use.
+        SyncLock sb
+            sb.Length = 0
+            sb.Append(value)
+            ' Ampersands must be replaced first, or the ampersands in the entities added below
+            ' would be escaped a second time.
+            sb.Replace("&", "&amp;")
+            sb.Replace("'", "&apos;")
+            sb.Replace("<", "&lt;")
+            sb.Replace(">", "&gt;")
+            sb.Replace("""", "&quot;")
+            Return sb.ToString()
+        End SyncLock
     End Function
 
     ''' <summary>

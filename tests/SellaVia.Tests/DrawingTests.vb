@@ -88,6 +88,8 @@ Public Class TableTests
             t.ColorHeadColCombine = Color.Blue
             t.AddHeadColCombine(0, 1, "")
             t.Draw(p.g)
+            t.Draw(p.g)
+            Assert.Equal(40.0F, t(0))
             Assert.Equal(Color.Blue.ToArgb(), p.Pixel(150, 5))
             Assert.Equal(Color.LightGray.ToArgb(), p.Pixel(150, 15))
             Assert.Equal(Color.White.ToArgb(), p.Pixel(150, 80))

@@ -5,15 +5,16 @@ Public Class TestDocument
     Public Owner As LoadSave
     Public Loaded As New List(Of String)
     Public Saved As New List(Of String)
+    Public Works As Boolean = True
 
     Public Function LoadFile() As Boolean Implements ILoadSave.LoadFile
         Loaded.Add(Owner.FileName)
-        Return True
+        Return Works
     End Function
 
     Public Function SaveFile() As Boolean Implements ILoadSave.SaveFile
         Saved.Add(Owner.FileName)
-        Return True
+        Return Works
     End Function
 
     Public Function DataChanged() As Boolean Implements ILoadSave.DataChanged
@@ -43,6 +44,18 @@ Public Class LoadSaveTests
         Assert.Equal({"/tmp/a.txt"}, doc.Saved)
     End Sub
 
+    <Fact()> Public Sub FailedLoadOrSaveIsReportedAndNotListed()
+        Dim doc As New TestDocument()
+        Dim list As RecentFile_List = NewList(New ToolStripMenuItem("File"), "Test_" & Guid.NewGuid.ToString("N"))
+        doc.Owner = New LoadSave(doc, list)
+        doc.Works = False
+
+        Assert.False(doc.Owner.Load("/tmp/broken.txt"))
+        Assert.False(doc.Owner.Save())
+        Assert.Equal({"/tmp/broken.txt"}, doc.Saved)
+        Assert.Equal("1 File", list(1).Text)
+    End Sub
+
     <Fact()> Public Sub TextsComeFromTheResourcesUntilSet()
         Dim ls As New LoadSave(New TestDocument(), Nothing)
         Assert.Equal("All Files (*.*)|*.*", ls.Filter)
@@ -61,6 +74,7 @@ Public Class LoadSaveTests
         Assert.Equal({"&1 /B", "&2 /c", "&3 /a"}, {list(1).Text, list(2).Text, list(3).Text})
         list.Add("/d")
         Assert.Equal({"&1 /d", "&2 /B", "&3 /c"}, {list(1).Text, list(2).Text, list(3).Text})
+        Assert.Null(list(0))
     End Sub
 
     <Fact()> Public Sub RecentListIsSavedAndLoadedAgain()

@@ -20,6 +20,20 @@ Public Class XmlTests
         Assert.Throws(Of Exception)(Function() XML.ValueString("k", "x", "1", "y"))
     End Sub
 
+    <Fact()> Public Sub ValueStringGivesEachThreadItsOwnText()
+        Dim wrong As Integer = 0
+        Dim work = Sub(text As String)
+                       For i As Integer = 1 To 20000
+                           If XML.ValueString("k", text) <> "<k value=""" & text & """ />" Then Threading.Interlocked.Increment(wrong)
+                       Next
+                   End Sub
+        Dim other As New Threading.Thread(Sub() work("bbbbbbbbbbbbbbbb"))
+        other.Start()
+        work("aaaaaaaa")
+        other.Join()
+        Assert.Equal(0, wrong)
+    End Sub
+
     <Fact()> Public Sub GetAttributesConvertsOrFallsBack()
         Dim n As XmlNode = Node("<n a=""12"" b=""abc"" />")
         Assert.Equal(12, XML.GetAttributes(Of Integer)(n, "a", 5))
