@@ -5,7 +5,7 @@
 Public Class RTFText
 
     Private _RTFBox As RichTextBox
-    Public Shared cCrLf As String = Convert.ToChar(13).ToString & Convert.ToChar(10).ToString
+    Public Shared cCrLf As String = vbCrLf
 
     Public Sub New()
         _RTFBox = Nothing
@@ -77,7 +77,7 @@ Public Class RTFText
         Loop While Not FText.IndexOf("\t[") = -1
 
         ' Every remaining literal "\t" becomes a real tab character.
-        FText = FText.Replace("\t", Convert.ToChar(09).ToString)
+        FText = FText.Replace("\t", vbTab)
 
         'Beginn der Formatierung suchen
         Do
