@@ -3,7 +3,6 @@ Imports System.ComponentModel
 
 Public Class EMail
 
-    ' Methods
     Private Shared Sub Msg_NoEmailClient()
         Dim newLine As String = Environment.NewLine
         Dim part_1 As String = My.Resources.Msg_NoEmailClient_1

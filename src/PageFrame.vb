@@ -457,7 +457,6 @@ Public Class PageFrame
     End Sub
     Public Sub OutTextRow(ByVal g As Graphics, ByVal Text As String, ByVal CrLf As Boolean)
         If IsPage() Then
-            Dim sz As SizeF
             g.DrawString(Text, _Font, Brushes.Black, _ClientBounds.Left, _ClientBounds.Top + (_Row - _StartRow) * _HeightRow)
             ' _Current.X is left where the text ends so later output can continue there.
             _Current.X = _ClientBounds.Left + g.MeasureString(Text, _Font, _ptf, _strfmt).Width
@@ -474,7 +473,6 @@ Public Class PageFrame
     End Sub
     Public Sub OutTextRow(ByVal g As Graphics, ByVal x As Single, ByVal Row As Integer, ByVal Text As String, ByVal CrLf As Boolean)
         If IsPage() Then
-            Dim sz As SizeF
             g.DrawString(Text, _Font, Brushes.Black, x, _ClientBounds.Top + (Row - _StartRow) * _HeightRow)
             _Current.X = x + g.MeasureString(Text, _Font, _ptf, _strfmt).Width
         End If
@@ -697,24 +695,24 @@ Public Class PageFrame
         'Größe des Wasserzeichen berechnen um es rotiert dann diagonal auf das Blatt zu zeichnen.
         'tan (alpha) = gegenecke / ankathete
         'tan = (Y_Blatt / X_Blatt)
-        Dim trans_Magnitude As New Drawing2D.Matrix
+        Dim trans_Rotation As New Drawing2D.Matrix
         ' Adding 6 and 20 (twice the top/bottom and left/right offsets) gives the area between
         ' header and footer lines across the full margin width, so the text follows that diagonal.
         ' Example: 180 x 250 mm gives atan(250/180) ≈ 54.2°, and the negative angle makes the text
         ' rise from lower left to upper right.
-        trans_Magnitude.Rotate(-CSng((Math.Atan((Me.ClientBound.Height + 6.0F) / (Me.ClientBound.Width + 20.0F)) * 180 / Math.PI)))
+        trans_Rotation.Rotate(-CSng((Math.Atan((Me.ClientBound.Height + 6.0F) / (Me.ClientBound.Width + 20.0F)) * 180 / Math.PI)))
 
         'ZURÜCKVERSCHIEBEN
-        Dim trans_done As New Drawing2D.Matrix
-        trans_done.Translate(CSng(-0.5 * boundingRect.Width), CSng(-0.5 * boundingRect.Height))
+        Dim trans_Back As New Drawing2D.Matrix
+        trans_Back.Translate(CSng(-0.5 * boundingRect.Width), CSng(-0.5 * boundingRect.Height))
 
         ' Matrix.Multiply prepends by default, so the path is first shifted by minus half its
         ' size, then rotated, then shifted back and finally moved to (x, y). The text therefore
         ' turns about its own middle; reordering these calls would swing it around the page origin
         ' instead.
         translation.Multiply(trans_ContentOfCenter)
-        translation.Multiply(trans_Magnitude)
-        translation.Multiply(trans_done)
+        translation.Multiply(trans_Rotation)
+        translation.Multiply(trans_Back)
 
         Dim pen As Pen = New Pen(_WaterMarkColor, _WaterMarkPenWidth)
         ' This replaces any transform already on g; the Save above and the Restore below give the
@@ -906,7 +904,6 @@ Public Class PageFrame
 
 
             state = g.Save()
-            Dim size As SizeF
             ' The origin moves one text height left of the frame at the top of the footer. After
             ' the -90° turn the text runs upward and its height extends right, ending at the frame
             ' edge.
