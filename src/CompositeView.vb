@@ -117,9 +117,9 @@ Public Class CompositeView
 	Private Sub ObjectTreeView_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles ObjectTreeView.AfterSelect
 		' The handler cannot name DataTreeNode(Of T) without T, so the value is read by property
 		' name through reflection.
-		Dim PropertList() As System.Reflection.PropertyInfo = Me.ObjectTreeView.SelectedNode.GetType.GetProperties
+		Dim PropertyList() As System.Reflection.PropertyInfo = Me.ObjectTreeView.SelectedNode.GetType.GetProperties
 
-		For Each pi As System.Reflection.PropertyInfo In PropertList
+		For Each pi As System.Reflection.PropertyInfo In PropertyList
 			If pi.Name = "NodeDataElement" Then
 				Me.PropertyGrid1.SelectedObject = pi.GetValue(Me.ObjectTreeView.SelectedNode, Nothing)
 				Exit Sub

@@ -17,7 +17,7 @@ Public Class ParameterString
         Dim OriginalMatchCollection As MatchCollection = reg.Matches(formatString)
         Dim i As Integer = 0
         Dim currentMatchCollection As MatchCollection
-        Dim iterValue As Integer = -1
+        Dim highestIndex As Integer = -1
         ' This list is shared by all callers and is reset on each call.
         UniquePatternList.Clear()
         For i = 0 To OriginalMatchCollection.Count - 1
@@ -27,8 +27,8 @@ Public Class ParameterString
 
                 ' Tracks the highest index used. The first one or two digits of the match are the
                 ' index.
-                If CInt(currentMatchCollection(0).Value) > iterValue Then
-                    iterValue = CInt(currentMatchCollection(0).Value)
+                If CInt(currentMatchCollection(0).Value) > highestIndex Then
+                    highestIndex = CInt(currentMatchCollection(0).Value)
                 End If
             End If
         Next
@@ -36,7 +36,7 @@ Public Class ParameterString
         ' highest index is one less. "{0} {1} {0}" with 2 arguments formats, but "{0:N2} {0}"
         ' counts as two placeholders. With no placeholders and no arguments, String.Format still
         ' runs.
-        If UniquePatternList.Count = arg.GetLength(0) And iterValue = (arg.GetLength(0) - 1) Then
+        If UniquePatternList.Count = arg.GetLength(0) And highestIndex = (arg.GetLength(0) - 1) Then
             Return String.Format(formatString, arg)
         Else
             Return formatString
